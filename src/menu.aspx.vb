@@ -125,9 +125,9 @@ Public Class AspxZip
             Exit Sub
         ElseIf Not strZipFilePath.Length >= 1 Then
             strZipFilePath = New DirectoryInfo(strSrcDir & ".zip").ToString
+        Else
+            strZipFilePath = Server.MapPath(strZipFilePath)
         End If
-
-        strZipFilePath = Server.MapPath(strZipFilePath)
 
         If File.Exists(strZipFilePath) And (Not chkZipOverwrite.Checked) Then
             lblCompressStatus.Text = "错误：指定的文件已经存在"
@@ -144,6 +144,7 @@ Public Class AspxZip
             End If
 
             ZipFiles(strSrcDir)
+            strmZipOutputStream.Close()
 
             Dim fiFileInfo As System.IO.FileInfo
             fiFileInfo = New FileInfo(strZipFilePath)
