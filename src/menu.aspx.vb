@@ -250,17 +250,19 @@ Public Class AspxZip
                             Dim nSize As Integer = 2048
                             Dim data As Byte() = New Byte(2048) {}
 
-                            While True
-                                nSize = zis.Read(data, 0, data.Length)
-                                If nSize > 0 Then
-                                    strmStreamWriter.Write(data, 0, nSize)
-                                    nTotalSize += nSize
-                                Else
-                                    Exit While
-                                End If
-                            End While
-
-                            strmStreamWriter.Close()
+                            Try
+                                While True
+                                    nSize = zis.Read(data, 0, data.Length)
+                                    If nSize > 0 Then
+                                        strmStreamWriter.Write(data, 0, nSize)
+                                        nTotalSize += nSize
+                                    Else
+                                        Exit While
+                                    End If
+                                End While
+                            Finally
+                                strmStreamWriter.Close()
+                            End Try
                         End If
                     End If
                 End If
