@@ -28,7 +28,7 @@ Public Class AspxZip
     Dim nFileCount As Integer
     Dim nTotalSize As Integer
     Dim nArchiveSize As Integer
-    Dim dtDateTime As Date
+    Dim dtEndTime As Date
     Dim dtStartTime As Date
     Dim objZipEntry As ZipEntry
     Dim objCrc32 As Crc32 = New Crc32()
@@ -36,7 +36,7 @@ Public Class AspxZip
     Dim strmFile As FileStream
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        dtDateTime = New Date
+        dtEndTime = New Date
         dtStartTime = DateTime.Now
         Dim sb As StringBuilder = New StringBuilder()
         Dim strThisPage As String = Request.Url.ToString
@@ -153,8 +153,8 @@ Public Class AspxZip
             nTotalSize = nTotalSize / 1024
             nArchiveSize = nArchiveSize / 1024
 
-            dtDateTime = DateTime.Now
-            Dim nTimeTook As Integer = CInt((dtDateTime - dtStartTime).TotalMilliseconds)
+            dtEndTime = DateTime.Now
+            Dim nTimeTook As Integer = CInt((dtEndTime - dtStartTime).TotalMilliseconds)
             Dim nZipRate As Integer = 0
             If nTimeTook > 0 Then nZipRate = (nTotalSize / (nTimeTook)) * 1000
 
@@ -192,8 +192,8 @@ Public Class AspxZip
                 nTotalSize = nTotalSize / 1024
                 nArchiveSize = nArchiveSize / 1024
 
-                dtDateTime = DateTime.Now
-                Dim nTimeTook As Integer = CInt((dtDateTime - dtStartTime).TotalMilliseconds)
+                dtEndTime = DateTime.Now
+                Dim nTimeTook As Integer = CInt((dtEndTime - dtStartTime).TotalMilliseconds)
                 Dim nZipRate As Integer = 0
                 If nTimeTook > 0 Then nZipRate = (nTotalSize / (nTimeTook)) * 1000
 
@@ -234,19 +234,19 @@ Public Class AspxZip
                 If zis.CanDecompressEntry Then
 
                     Dim strDirName As String
+                    Dim strEntryName As String
                     Dim strFileName As String
-                    Dim strFullPath As String
 
                     strDirName = ""
-                    strFileName = ""
-                    strFileName = zen.Name
-                    If createFolders And Not (strFileName Is Nothing OrElse strFileName.Length = 0) Then strDirName = Path.GetDirectoryName(strFileName) + "\"
-                    strFullPath = Path.GetFileName(strFileName)
+                    strEntryName = ""
+                    strEntryName = zen.Name
+                    If createFolders And Not (strEntryName Is Nothing OrElse strEntryName.Length = 0) Then strDirName = Path.GetDirectoryName(strEntryName) + "\"
+                    strFileName = Path.GetFileName(strEntryName)
 
-                    If IsInsideFolder(strBaseFull, strTargetDirectory & strDirName) AndAlso IsInsideFolder(strBaseFull, strTargetDirectory & strDirName & strFullPath) Then
+                    If IsInsideFolder(strBaseFull, strTargetDirectory & strDirName) AndAlso IsInsideFolder(strBaseFull, strTargetDirectory & strDirName & strFileName) Then
                         Directory.CreateDirectory(strTargetDirectory & strDirName)
-                        If Not (strFullPath Is Nothing OrElse strFullPath.Length = 0) AndAlso ((File.Exists(strTargetDirectory & strDirName & strFullPath) And overWrite) Or (Not File.Exists(strTargetDirectory & strDirName & strFullPath))) Then
-                            Dim strmStreamWriter As FileStream = File.Create(strTargetDirectory & strDirName & strFullPath)
+                        If Not (strFileName Is Nothing OrElse strFileName.Length = 0) AndAlso ((File.Exists(strTargetDirectory & strDirName & strFileName) And overWrite) Or (Not File.Exists(strTargetDirectory & strDirName & strFileName))) Then
+                            Dim strmStreamWriter As FileStream = File.Create(strTargetDirectory & strDirName & strFileName)
                             Dim nSize As Integer = 2048
                             Dim data As Byte() = New Byte(2048) {}
 
@@ -312,7 +312,7 @@ Public Class AspxZip
 
     Private Sub ZipFiles(ByVal strFolder As String)
         Dim strFile As String
-        Dim ctrBuffer As Byte()
+        Dim abyBuffer As Byte()
         Dim arrFilenames As String() = Directory.GetFiles(strFolder)
 
         For Each strFile In arrFilenames
@@ -324,17 +324,17 @@ Public Class AspxZip
                     If File.Exists(strFile) Then
                         strmFile = File.OpenRead(strFile)
                         nTotalSize += strmFile.Length
-                        ReDim ctrBuffer(strmFile.Length - 1)
-                        strmFile.Read(ctrBuffer, 0, ctrBuffer.Length)
+                        ReDim abyBuffer(strmFile.Length - 1)
+                        strmFile.Read(abyBuffer, 0, abyBuffer.Length)
                         objZipEntry = New ZipEntry(strPath)
                         objZipEntry.DateTime = DateTime.Now
                         objZipEntry.Size = strmFile.Length
                         strmFile.Close()
                         objCrc32.Reset()
-                        objCrc32.Update(ctrBuffer)
+                        objCrc32.Update(abyBuffer)
                         objZipEntry.Crc = objCrc32.Value
                         strmZipOutputStream.PutNextEntry(objZipEntry)
-                        strmZipOutputStream.Write(ctrBuffer, 0, ctrBuffer.Length)
+                        strmZipOutputStream.Write(abyBuffer, 0, abyBuffer.Length)
                     End If
                 Catch excError As Exception
                     Throw excError
