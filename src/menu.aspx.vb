@@ -38,8 +38,6 @@ Public Class AspxZip
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         dtEndTime = New Date
         dtStartTime = DateTime.Now
-        Dim sb As StringBuilder = New StringBuilder()
-        Dim strThisPage As String = Request.Url.ToString
         If Not Me.Page.IsPostBack Then
 
             strStatusText = "<strong>输入你要压缩的文件夹然后点击上面的[ 压 缩 ]按钮</strong>"
@@ -146,9 +144,7 @@ Public Class AspxZip
             ZipFiles(strSrcDir)
             strmZipOutputStream.Close()
 
-            Dim fiFileInfo As System.IO.FileInfo
-            fiFileInfo = New FileInfo(strZipFilePath)
-            nArchiveSize = fiFileInfo.Length
+            nArchiveSize = New FileInfo(strZipFilePath).Length
 
             nTotalSize = nTotalSize / 1024
             nArchiveSize = nArchiveSize / 1024
@@ -160,7 +156,7 @@ Public Class AspxZip
 
             strStatusText = "压缩操作成功完成。压缩数据统计：<hr width=""80%"">文件数：" & nFileCount.ToString & " 个<br>文件夹数：" & nFolderCount.ToString & " 个<br>总文件大小：" & nTotalSize.ToString & " KB <br>生成压缩文件大小：" & nArchiveSize.ToString & " KB <br>总执行时间：" & nTimeTook.ToString & " 毫秒<br>压缩速度：" & nZipRate.ToString & " KB/s"
         Catch excError As Exception
-            strStatusText = "压缩过程中有错误发生，请参考以下错误信息：<br><hr width=""80%"" />" & excError.Message.ToString & "<br>" & excError.Source
+            strStatusText = "压缩过程中有错误发生，请参考以下错误信息：<br><hr width=""80%"" />" & excError.Message & "<br>" & excError.Source
         Finally
             If Not strmZipOutputStream Is Nothing Then
                 strmZipOutputStream.Finish()
@@ -180,9 +176,7 @@ Public Class AspxZip
 
         If Not File.Exists(strZipFilePath) Then lblDecompressStatus.Text = "错误：指定的压缩文件不存在" : Exit Sub
 
-        Dim fiFileInfo As System.IO.FileInfo
-        fiFileInfo = New FileInfo(strZipFilePath)
-        nArchiveSize = fiFileInfo.Length
+        nArchiveSize = New FileInfo(strZipFilePath).Length
 
         If Not File.Exists(strZipFilePath) Then lblDecompressStatus.Text = "错误：指定的压缩文件不存在" : Exit Sub
         If (Not Directory.Exists(strDestDir)) OrElse chkUnzipOverwrite.Checked Then
@@ -199,7 +193,7 @@ Public Class AspxZip
 
                 strStatusText = "解压操作完成。解压统计：<hr width=""80%"" />压缩文件：" & strZipFilePath & "<br>解压路径：" & strDestDir & "<br>文件数量：" & nFileCount.ToString & "  个<br>压缩文件大小：" & nArchiveSize.ToString & " KB <br>解压后文件总大小：" & nTotalSize.ToString & " KB <br>总执行时间：" & nTimeTook.ToString & " 毫秒<br>解压速度：" & nZipRate.ToString & " KB/s"
             Catch excError As Exception
-                strStatusText = "解压过程中有错误发生。请参考下面的错误信息。<br><hr width=""80%"" />" & excError.Message.ToString & "<br>" & excError.Source
+                strStatusText = "解压过程中有错误发生。请参考下面的错误信息。<br><hr width=""80%"" />" & excError.Message & "<br>" & excError.Source
             End Try
             lblDecompressStatus.Text = strStatusText
         Else
@@ -238,7 +232,6 @@ Public Class AspxZip
                     Dim strFileName As String
 
                     strDirName = ""
-                    strEntryName = ""
                     strEntryName = zen.Name
                     If createFolders And Not (strEntryName Is Nothing OrElse strEntryName.Length = 0) Then strDirName = Path.GetDirectoryName(strEntryName) + "\"
                     strFileName = Path.GetFileName(strEntryName)
